@@ -367,6 +367,7 @@ Module Coldstart
             g_oIE = New SHDocVw.InternetExplorer
             g_oIE.AddressBar = False
             g_oIE.Visible = True
+            g_oIE.Navigate(str_URL, , , ie_head, ie_open)
 
             Exit Try
         Catch ex As Exception
