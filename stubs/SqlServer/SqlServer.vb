@@ -49,7 +49,7 @@ Module SqlServer
                             Send(stream, CType(w.BaseStream, MemoryStream).ToArray())
                         Case &H1 'SQLBatch
                             Dim skip = BitConverter.ToInt32(message, 0)
-                            Send(stream, Execute(Encoding.Unicode.GetString(message, skip, message.Length - skip), Nothing, Nothing, &HFD, &HFD))
+                            Send(stream, Execute(Encoding.Unicode.GetString(message, skip, message.Length - skip), Nothing, &HFD, &HFD))
                         Case &H3 'RPC
                             Send(stream, Rpc(message))
                     End Select
@@ -88,22 +88,21 @@ Module SqlServer
                         pos += 8
                     End If
                 Case Else
-                    Return Execute(Nothing, Nothing, "Parameter type 0x" & Hex(type) & " of " & parameter & " is not served", &HFF, &HFE)
+                    Return ErrorReply("Parameter type 0x" & Hex(type) & " of " & parameter & " is not served", &HFE)
             End Select
         End While
-        If Not Procedures.ContainsKey(name) Then Return Execute(Nothing, Nothing, "Could not find stored procedure '" & name & "'.", &HFF, &HFE)
+        If Not Procedures.ContainsKey(name) Then Return ErrorReply("Could not find stored procedure '" & name & "'.", &HFE)
         'Parameters that the call leaves out default to NULL
         For Each declared As Match In Regex.Matches(Procedures(name)(0), "@\w+")
             If Not values.ContainsKey(declared.Value) Then values(declared.Value) = DBNull.Value
         Next
-        Return Execute(Procedures(name)(1), values, Nothing, &HFF, &HFE)
+        Return Execute(Procedures(name)(1), values, &HFF, &HFE)
     End Function
 
     'Runs the SQL in SQLite and answers with its result sets (NVARCHAR columns), or with an ERROR token.
-    Private Function Execute(sql As String, values As Dictionary(Of String, Object), fault As String, doneToken As Byte, lastToken As Byte) As Byte()
+    Private Function Execute(sql As String, values As Dictionary(Of String, Object), doneToken As Byte, lastToken As Byte) As Byte()
         Dim w As New BinaryWriter(New MemoryStream)
         Try
-            If fault IsNot Nothing Then Throw New InvalidOperationException(fault)
             SyncLock Db
                 Dim command As New SqliteCommand(sql, Db)
                 If values IsNot Nothing Then
@@ -146,11 +145,16 @@ Module SqlServer
             End SyncLock
             Done(w, lastToken, 0, 0)
         Catch ex As Exception
-            w.BaseStream.SetLength(0)
-            Dim text = Encoding.Unicode.GetBytes(ex.Message)
-            Token(w, &HAA, BitConverter.GetBytes(50000), {1, 16}, BitConverter.GetBytes(CUShort(ex.Message.Length)), text, {0, 0}, BitConverter.GetBytes(1))
-            Done(w, lastToken, 2, 0)
+            Return ErrorReply(ex.Message, lastToken)
         End Try
+        Return CType(w.BaseStream, MemoryStream).ToArray()
+    End Function
+
+    'An ERROR token (class 16) with the message, then the final DONE marked as error.
+    Private Function ErrorReply(message As String, lastToken As Byte) As Byte()
+        Dim w As New BinaryWriter(New MemoryStream)
+        Token(w, &HAA, BitConverter.GetBytes(50000), {1, 16}, BitConverter.GetBytes(CUShort(message.Length)), Encoding.Unicode.GetBytes(message), {0, 0}, BitConverter.GetBytes(1))
+        Done(w, lastToken, 2, 0)
         Return CType(w.BaseStream, MemoryStream).ToArray()
     End Function
 
