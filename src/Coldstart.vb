@@ -147,7 +147,7 @@ Module Coldstart
                 End Select
             Catch ex As Exception
                 Console.WriteLine("DDE Version Error: " + ex.Message)
-
+                ErrCD = 1
             End Try
 
 
@@ -177,8 +177,8 @@ Module Coldstart
 
             param2 = "&"
             param1 = "_function=retrieve"
-            param3 = "_user=" & edk_User
-            param4 = "_password=" & edk_Password
+            param3 = "_user=" & System.Net.WebUtility.UrlEncode(edk_User)
+            param4 = "_password=" & System.Net.WebUtility.UrlEncode(edk_Password)
             param5 = "_logoff=1"
             post_server = ""
 
@@ -213,7 +213,7 @@ Module Coldstart
                     viewmode = dr.Rows(0).Item("viewmode")
                     post_server = "_server=" + cold_Server
 
-                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4 & param2
+                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4
 
                     post_folder = "_folder=" + dr.Rows(0).Item("HOST")
 
@@ -228,11 +228,6 @@ Module Coldstart
                             "Erstellung od. Valuta Datum=" & edk_Datum & param2 & _
                             "Erstellung od. Valuta Datum2=" & edk_Datum
                     End If
-
-                    post_data = post_data & param2 & "Dokument-Id=" & edk_DocID & param2 & _
-                        post_folder & param2 & _
-                        "Erstellung od. Valuta Datum=" & edk_Datum & param2 & _
-                        "Erstellung od. Valuta Datum2=" & edk_Datum
 
                     '----------------------------------------------------------------------------------------------------------
                     'Unterscheidung von Bewegungsdaten 
@@ -361,8 +356,8 @@ Module Coldstart
 
             ie_head = System.Text.Encoding.ASCII.GetBytes(post_data)
 
-            ie_open = "Content-Type: application/x-www-form-urlencoded, " & _
-                        "Cache-Control: no-cache"
+            ie_open = "Content-Type: application/x-www-form-urlencoded" & vbCrLf & _
+                        "Cache-Control: no-cache" & vbCrLf
 
             g_oIE = New SHDocVw.InternetExplorer
             g_oIE.AddressBar = False
@@ -417,7 +412,7 @@ Module Coldstart
                 x$ = x$ & str_args(i) & " "
             Next i
 
-            If InStr(x$, "/?") > 0 Or InStr(x$, "-?") > 0 Then Exit Sub
+            If InStr(x$, "/?") > 0 Or InStr(x$, "-?") > 0 Then End
 
             arr_Args = Split(x$, "/")
 

@@ -71,7 +71,7 @@ Public Class ColdstrtTests
     Public Sub BrowserView_NavigatesToRetrievalOfEachBelegart()
         WithDatabase("INSERT INTO applikation_odwek VALUES ('ODWEK');" & Settings & ZvRow, Sub()
                 Dim expected = {
-                    ("HOST", "http://localhost/host", "_server=SRV-HOST&_user=hans&_password=geheim&&Dokument-Id=4711&_folder=Ordner HOST&Erstellung od. Valuta Datum=15.03.2009&"),
+                    ("HOST", "http://localhost/host", "_server=SRV-HOST&_user=hans&_password=geheim&Dokument-Id=4711&_folder=Ordner HOST&Erstellung od. Valuta Datum=15.03.2009&"),
                     ("UVM", "http://localhost/uvm", "_server=SRV-UVM&_user=hans&_password=geheim&Auftrag-Nr.=A12&Dokumenttyp=KA&_folder=Ordner UVM&Dokument-ID=4711&Erfassungsdatum=15.03.2009&"),
                     ("ZV", "http://localhost/zv", "_server=SRV-ZV&_user=hans&_password=geheim&Auftrag-Nr.=A12&Dokumenttyp=KA&_folder=Ordner ZV&Paginator=4711"),
                     ("ARCHIV", "http://localhost/edoka", "_server=SRV-EDOKA&_user=hans&_password=geheim&Dokument-Id=4711&_folder=Ordner EDOKA&Archiv-Datum=15.03.2009&")}
@@ -79,7 +79,7 @@ Public Class ColdstrtTests
                     Dim result = Run(branch.Item1)
                     Assert.Contains("Navigate URL: " & branch.Item2 & vbLf, result.Output)
                     Assert.Contains("Navigate PostData: _function=retrieve&_logoff=1&" & branch.Item3, result.Output)
-                    Assert.Contains("Navigate Headers: Content-Type: application/x-www-form-urlencoded", result.Output)
+                    Assert.Contains("Navigate Headers: Content-Type: application/x-www-form-urlencoded" & vbCrLf & "Cache-Control: no-cache" & vbCrLf, result.Output)
                     Assert.Equal(0, result.ExitCode)
                 Next
                      End Sub)
