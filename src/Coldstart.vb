@@ -74,11 +74,11 @@ Module Coldstart
         Dim ie_post As Object
         Dim ie_outbuf As Object
         Dim returnValue As Integer
-        Dim param1 As String
-        Dim param2 As String
-        Dim param3 As String
-        Dim param4 As String
-        Dim param5 As String
+        Dim post_function As String
+        Dim post_separator As String
+        Dim post_user As String
+        Dim post_password As String
+        Dim post_logoff As String
         Dim post_server As String
         Dim post_folder As String
 
@@ -175,11 +175,11 @@ Module Coldstart
             ReDim post_buf(0)
             ReDim post_buf(0)
 
-            param2 = "&"
-            param1 = "_function=retrieve"
-            param3 = "_user=" & System.Net.WebUtility.UrlEncode(edk_User)
-            param4 = "_password=" & System.Net.WebUtility.UrlEncode(edk_Password)
-            param5 = "_logoff=1"
+            post_separator = "&"
+            post_function = "_function=retrieve"
+            post_user = "_user=" & System.Net.WebUtility.UrlEncode(edk_User)
+            post_password = "_password=" & System.Net.WebUtility.UrlEncode(edk_Password)
+            post_logoff = "_logoff=1"
             post_server = ""
 
 
@@ -213,19 +213,19 @@ Module Coldstart
                     viewmode = dr.Rows(0).Item("viewmode")
                     post_server = "_server=" + cold_Server
 
-                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4
+                    post_data = post_function & post_separator & post_logoff & post_separator & post_server & post_separator & post_user & post_separator & post_password
 
                     post_folder = "_folder=" + dr.Rows(0).Item("HOST")
 
                     If post_folder = "_folder=WELVITIX Kundenoutput ab 01.08.2008" Then
-                        post_data = post_data & param2 & "Dokumenten-Id=" & edk_DocID & param2 & _
-                            post_folder & param2 & _
-                            "Erstellung od. Valuta Datum=" & edk_Datum & param2 & _
+                        post_data = post_data & post_separator & "Dokumenten-Id=" & edk_DocID & post_separator & _
+                            post_folder & post_separator & _
+                            "Erstellung od. Valuta Datum=" & edk_Datum & post_separator & _
                             "Erstellung od. Valuta Datum2=" & edk_Datum
                     Else
-                        post_data = post_data & param2 & "Dokument-Id=" & edk_DocID & param2 & _
-                            post_folder & param2 & _
-                            "Erstellung od. Valuta Datum=" & edk_Datum & param2 & _
+                        post_data = post_data & post_separator & "Dokument-Id=" & edk_DocID & post_separator & _
+                            post_folder & post_separator & _
+                            "Erstellung od. Valuta Datum=" & edk_Datum & post_separator & _
                             "Erstellung od. Valuta Datum2=" & edk_Datum
                     End If
 
@@ -250,15 +250,15 @@ Module Coldstart
                     viewmode = dr.Rows(0).Item("viewmode")
                     post_server = "_server=" + cold_Server
 
-                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4
+                    post_data = post_function & post_separator & post_logoff & post_separator & post_server & post_separator & post_user & post_separator & post_password
 
                     post_folder = "_folder=" + dr.Rows(0).Item("UVM")
 
-                    post_data = post_data & param2 & "Auftrag-Nr.=" & edk_Auftragnr & param2 & _
-                                            "Dokumenttyp=" & edk_Dokumenttyp & param2 & _
-                                            post_folder & param2 & _
-                                            "Dokument-ID=" & edk_DocID & param2 & _
-                                            "Erfassungsdatum=" & edk_Datum & param2 & _
+                    post_data = post_data & post_separator & "Auftrag-Nr.=" & edk_Auftragnr & post_separator & _
+                                            "Dokumenttyp=" & edk_Dokumenttyp & post_separator & _
+                                            post_folder & post_separator & _
+                                            "Dokument-ID=" & edk_DocID & post_separator & _
+                                            "Erfassungsdatum=" & edk_Datum & post_separator & _
                                             "Erfassungsdatum2=" & edk_Datum
 
                     '----------------------------------------------------------------------------------------------------------
@@ -297,13 +297,13 @@ Module Coldstart
                     viewmode = dr.Rows(0).Item("viewmode")
                     post_server = "_server=" + cold_Server
 
-                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4
+                    post_data = post_function & post_separator & post_logoff & post_separator & post_server & post_separator & post_user & post_separator & post_password
 
                     post_folder = "_folder=" + dr.Rows(0).Item("ZV")
 
-                    post_data = post_data & param2 & "Auftrag-Nr.=" & edk_Auftragnr & param2 & _
-                                            "Dokumenttyp=" & edk_Dokumenttyp & param2 & _
-                                            post_folder & param2 & _
+                    post_data = post_data & post_separator & "Auftrag-Nr.=" & edk_Auftragnr & post_separator & _
+                                            "Dokumenttyp=" & edk_Dokumenttyp & post_separator & _
+                                            post_folder & post_separator & _
                                             "Paginator=" & edk_DocID
 
                     '----------------------------------------------------------------------------------------------------------
@@ -324,13 +324,13 @@ Module Coldstart
                     viewmode = dr.Rows(0).Item("viewmode")
                     post_server = "_server=" + cold_Server
 
-                    post_data = param1 & param2 & param5 & param2 & post_server & param2 & param3 & param2 & param4
+                    post_data = post_function & post_separator & post_logoff & post_separator & post_server & post_separator & post_user & post_separator & post_password
 
                     post_folder = "_folder=" + dr.Rows(0).Item("EDOKAFolder")
 
-                    post_data = post_data & param2 & "Dokument-Id=" & edk_DocID & param2 & _
-                                            post_folder & param2 & _
-                                            "Archiv-Datum=" & edk_Datum & param2 & _
+                    post_data = post_data & post_separator & "Dokument-Id=" & edk_DocID & post_separator & _
+                                            post_folder & post_separator & _
+                                            "Archiv-Datum=" & edk_Datum & post_separator & _
                                             "Archiv-Datum2=" & edk_Datum
 
 
