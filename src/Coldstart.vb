@@ -69,10 +69,8 @@ Module Coldstart
         Dim drParameter As System.Data.SqlClient.SqlCommand
         Dim da_retrieve As SqlDataAdapter
         Dim post_data As String
-        Dim ie_open As Object
         Dim ie_head As Object
         Dim ie_post As Object
-        Dim ie_outbuf As Object
         Dim returnValue As Integer
         Dim post_function As String
         Dim post_separator As String
@@ -350,19 +348,17 @@ Module Coldstart
 
             PackBytes(post_buf, post_data)
 
-            ie_head = post_buf
-            ie_post = Nothing
-            ie_outbuf = Nothing
+            ie_post = post_buf
 
-            ie_head = System.Text.Encoding.ASCII.GetBytes(post_data)
+            ie_post = System.Text.Encoding.ASCII.GetBytes(post_data)
 
-            ie_open = "Content-Type: application/x-www-form-urlencoded" & vbCrLf & _
+            ie_head = "Content-Type: application/x-www-form-urlencoded" & vbCrLf & _
                         "Cache-Control: no-cache" & vbCrLf
 
             g_oIE = New SHDocVw.InternetExplorer
             g_oIE.AddressBar = False
             g_oIE.Visible = True
-            g_oIE.Navigate(str_URL, , , ie_head, ie_open)
+            g_oIE.Navigate(str_URL, , , ie_post, ie_head)
 
             Exit Try
         Catch ex As Exception
