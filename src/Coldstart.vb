@@ -171,7 +171,6 @@ Module Coldstart
             drParameter.Connection = New SqlConnection(Conn.scoDBConnection)
 
             ReDim post_buf(0)
-            ReDim post_buf(0)
 
             post_separator = "&"
             post_function = "_function=retrieve"
