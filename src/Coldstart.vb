@@ -66,7 +66,7 @@ Module Coldstart
         Dim cmd_viewmode As SqlCommand
         Dim da_data_retrieve, da_viewmode_retrieve As SqlDataAdapter
         Dim dr As System.Data.DataTable
-        Dim drParameter As System.Data.SqlClient.SqlCommand
+        Dim cmd_retrieve As System.Data.SqlClient.SqlCommand
         Dim da_retrieve As SqlDataAdapter
         Dim post_data As String
         Dim ie_head As Object
@@ -160,15 +160,15 @@ Module Coldstart
         Try
 
 
-            drParameter = New SqlCommand
+            cmd_retrieve = New SqlCommand
             dr = New DataTable
 
-            da_retrieve = New SqlDataAdapter(drParameter)
+            da_retrieve = New SqlDataAdapter(cmd_retrieve)
 
 
-            drParameter.CommandText = "dbo.sp_Migration_ODWEK"
-            drParameter.CommandType = CommandType.StoredProcedure
-            drParameter.Connection = New SqlConnection(Conn.scoDBConnection)
+            cmd_retrieve.CommandText = "dbo.sp_Migration_ODWEK"
+            cmd_retrieve.CommandType = CommandType.StoredProcedure
+            cmd_retrieve.Connection = New SqlConnection(Conn.scoDBConnection)
 
             ReDim post_buf(0)
 
@@ -194,14 +194,14 @@ Module Coldstart
 
                 Case "HOST"
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
                     255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, UCase(Trim(edk_Belegart))))
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
                                         8, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, "01.01.2008"))
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_DocID))
 
                     da_retrieve.Fill(dr)
@@ -233,11 +233,11 @@ Module Coldstart
                 Case "UVM"
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
                                                 255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, UCase(Trim(edk_Belegart))))
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
                                         8, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_Datum))
 
 
@@ -264,27 +264,27 @@ Module Coldstart
                 Case "ZV"
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
                                                 255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, UCase(Trim(edk_Belegart))))
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Datum", SqlDbType.DateTime, _
                                         8, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_Datum))
 
                     'For ZV-Daten keine DokumentenID verfügbar.
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, "''"))
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrdot", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrdot", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_Dokumenttyp))
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrdoc", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrdoc", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_DocID))
 
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrauf", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@ZVnrauf", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_Auftragnr))
 
 
@@ -309,10 +309,10 @@ Module Coldstart
                     '----------------------------------------------------------------------------------------------------------
 
                 Case Else 'Nichts von Oben, dann normale Info aus DB holen
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@Belegart", SqlDbType.VarChar, _
                                     255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, "EDOKA"))
 
-                    drParameter.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
+                    cmd_retrieve.Parameters.Add(New Data.SqlClient.SqlParameter("@DokumentID", SqlDbType.VarChar, _
                                         255, ParameterDirection.Input, True, 10, 0, "", DataRowVersion.Proposed, edk_DocID))
 
                     da_retrieve.Fill(dr)
@@ -333,12 +333,12 @@ Module Coldstart
 
             End Select
 
-            drParameter.Connection.Close()
+            cmd_retrieve.Connection.Close()
 
             da_retrieve.Dispose()
             da_retrieve = Nothing
-            drParameter.Dispose()
-            drParameter = Nothing
+            cmd_retrieve.Dispose()
+            cmd_retrieve = Nothing
             dr.Dispose()
             dr = Nothing
 
